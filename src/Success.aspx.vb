@@ -1,0 +1,15 @@
+Public Class Success
+    Inherits System.Web.UI.Page
+
+    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+
+    End Sub
+
+    ''' <summary>
+    ''' Handles timerHome.Tick despite its name; a tick does no work here.
+    ''' </summary>
+    Protected Sub Timer1_Tick(sender As Object, e As EventArgs) Handles timerHome.Tick
+
+    End Sub
+
+End Class
