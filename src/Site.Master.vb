@@ -86,7 +86,7 @@ Public Partial Class Site
         Tmp = New System.Drawing.Bitmap(Image, Dimens)
         AddText = System.Drawing.Graphics.FromImage(Tmp)
         AddText.DrawString(Text, Font, NewColor, Position)
-        Tmp.Save(Server.MapPath(NewImage))
+        Tmp.Save(Server.MapPath(NewImage), Format)
         AddText.Dispose()
         Tmp.Dispose()
     End Sub

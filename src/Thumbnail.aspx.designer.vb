@@ -10,5 +10,5 @@ Partial Public Class Thumbnail
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents ThumbnailSet1 As Global.ThumbnailSet
+    Protected WithEvents ThumbnailSet1 As Global.CricketForum.ThumbnailSet
 End Class

@@ -270,7 +270,7 @@ Public Class ThumbnailSet
         Next
     End Sub
 
-    Protected Sub Page_Dispose()
+    Protected Sub Page_Dispose() Handles Me.Disposed
         ' Dropping the lists releases the file name data after rendering.
         thumbFiles = Nothing
         imgFiles = Nothing
