@@ -24,8 +24,7 @@ Public Partial Class Site
         Dim statement As String
 
         ' Each subquery picks the single user with the highest value of one counter. Rows are
-        ' matched to images by position below, so the result depends on the row order the database
-        ' returns.
+        ' matched to images by their own ImageUrl below, whatever order the database returns them in.
         statement = "(select top 1 'Blog User : ' & username & ' has posted  maximum number of Posting : '  & max(PostedInfo) & ' and got Gift Vochures from Cricket Forum. ' as AlternateText , '~/Pictures/General/Adr1.jpg' as ImageUrl  from userprofile group by username order by max(PostedInfo) desc) Union " & _
      "(select top 1 'Blog User : ' & username & ' has posted  maximum number of Comments : '  & max(PostedComments) & ' and got Gift Vochures from Cricket Forum. ' as AlternateText  , '~/Pictures/General/Adr2.jpg' as ImageUrl  from userprofile group by username order by max(PostedComments) desc) Union " & _
      "(select top 1 'Blog User : ' & username & ' has answered  maximum number of Questions : '  & max(QuariesAnswered) & ' and got Gift Vochures from Cricket Forum. '  as AlternateText ,  '~/Pictures/General/Adr3.jpg' as ImageUrl  from userprofile group by username order by max(QuariesAnswered) desc) " & _
@@ -35,23 +34,23 @@ Public Partial Class Site
         Dim ds As DataSet = DataAccessLayer.ExecuteDataSet(statement)
         Dim dataRows As DataTable = ds.Tables(0)
 
-        ' With fewer than four rows, only that many images are rewritten and the rest keep their
+        ' With fewer than four rows, only their images are rewritten and the rest keep their
         ' earlier text.
         For index As Integer = 0 To dataRows.Rows.Count - 1
 
-            If index = 0 Then
+            If dataRows.Rows(index).Item("ImageUrl").ToString() = "~/Pictures/General/Adr1.jpg" Then
                 ' Adr1i.jpg is the blank template; Adr1.jpg is the output file the query names as
                 ' ImageUrl.
-                TextOnImage("~/Pictures/General/Adr1i.jpg", "~/Pictures/General/Adr1.jpg", dataRows.Rows(0).Item("AlternateText").ToString(), Imaging.ImageFormat.Jpeg, New Font("Arial", 12, FontStyle.Bold), Color.Purple, New Point(10, 10))
+                TextOnImage("~/Pictures/General/Adr1i.jpg", "~/Pictures/General/Adr1.jpg", dataRows.Rows(index).Item("AlternateText").ToString(), Imaging.ImageFormat.Jpeg, New Font("Arial", 12, FontStyle.Bold), Color.Purple, New Point(10, 10))
             End If
-            If index = 1 Then
-                TextOnImage("~/Pictures/General/Adr2i.jpg", "~/Pictures/General/Adr2.jpg", dataRows.Rows(1).Item("AlternateText").ToString(), Imaging.ImageFormat.Jpeg, New Font("Arial", 12, FontStyle.Bold), Color.Purple, New Point(10, 10))
+            If dataRows.Rows(index).Item("ImageUrl").ToString() = "~/Pictures/General/Adr2.jpg" Then
+                TextOnImage("~/Pictures/General/Adr2i.jpg", "~/Pictures/General/Adr2.jpg", dataRows.Rows(index).Item("AlternateText").ToString(), Imaging.ImageFormat.Jpeg, New Font("Arial", 12, FontStyle.Bold), Color.Purple, New Point(10, 10))
             End If
-            If index = 2 Then
-                TextOnImage("~/Pictures/General/Adr3i.jpg", "~/Pictures/General/Adr3.jpg", dataRows.Rows(2).Item("AlternateText").ToString(), Imaging.ImageFormat.Jpeg, New Font("Arial", 12, FontStyle.Bold), Color.Purple, New Point(10, 10))
+            If dataRows.Rows(index).Item("ImageUrl").ToString() = "~/Pictures/General/Adr3.jpg" Then
+                TextOnImage("~/Pictures/General/Adr3i.jpg", "~/Pictures/General/Adr3.jpg", dataRows.Rows(index).Item("AlternateText").ToString(), Imaging.ImageFormat.Jpeg, New Font("Arial", 12, FontStyle.Bold), Color.Purple, New Point(10, 10))
             End If
-            If index = 3 Then
-                TextOnImage("~/Pictures/General/Adr4i.jpg", "~/Pictures/General/Adr4.jpg", dataRows.Rows(3).Item("AlternateText").ToString(), Imaging.ImageFormat.Jpeg, New Font("Arial", 12, FontStyle.Bold), Color.Purple, New Point(10, 10))
+            If dataRows.Rows(index).Item("ImageUrl").ToString() = "~/Pictures/General/Adr4.jpg" Then
+                TextOnImage("~/Pictures/General/Adr4i.jpg", "~/Pictures/General/Adr4.jpg", dataRows.Rows(index).Item("AlternateText").ToString(), Imaging.ImageFormat.Jpeg, New Font("Arial", 12, FontStyle.Bold), Color.Purple, New Point(10, 10))
             End If
         Next
 
@@ -89,6 +88,9 @@ Public Partial Class Site
         Tmp.Save(Server.MapPath(NewImage), Format)
         AddText.Dispose()
         Tmp.Dispose()
+        Image.Dispose()
+        NewColor.Dispose()
+        Font.Dispose()
     End Sub
 
 End Class

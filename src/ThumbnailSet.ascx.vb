@@ -13,7 +13,7 @@ Public Class ThumbnailSet
     Inherits System.Web.UI.UserControl
 
     ''' <summary>
-    ''' Both lists stay Nothing until PreRender fills them, and stay Nothing if the matching folder
+    ''' Both lists stay Nothing until PreRender fills them, and stay empty if the matching folder
     ''' does not exist.
     ''' </summary>
     Private thumbFiles As List(Of String) = Nothing
@@ -215,10 +215,10 @@ Public Class ThumbnailSet
     Protected Sub ReadFileNames(ByVal dir As String, ByVal pattern As String, ByVal toExclude As String, ByRef l As List(Of String))
         ' The directory is a virtual path. The same string is reused to build the image URLs.
         Dim d As New IO.DirectoryInfo(Server.MapPath(dir))
+        If l Is Nothing Then
+            l = New List(Of String)
+        End If
         If d.Exists Then
-            If l Is Nothing Then
-                l = New List(Of String)
-            End If
             ' Entries are not trimmed and are compared exactly, including case. With "a.jpg,
             ' b.jpg", the second entry is " b.jpg".
             Dim xList As New List(Of String)(toExclude.Split(","c))

@@ -28,6 +28,12 @@ Public Class SiteTests
         For Each image As String In AdImages()
             Assert.NotEqual(IO.File.ReadAllBytes(image.Replace(".jpg", "i.jpg")), IO.File.ReadAllBytes(image))
         Next
+        ' Adr1.jpg shows its own row's text, so it stays the same when another row's text changes
+        ' the order in which the database returns the rows.
+        Dim first As Byte() = IO.File.ReadAllBytes(AdImages()(0))
+        site.SetUsers({"alice", 12, 1, 1, 1}, {"bob", 3, 25, 1, 9})
+        site.Download("/Success.aspx")
+        Assert.Equal(first, IO.File.ReadAllBytes(AdImages()(0)))
     End Sub
 
     <Fact>
@@ -86,6 +92,15 @@ Public Class SiteTests
             Assert.All(links.Cast(Of Match)(), Sub(m) Assert.Equal(m.Groups(1).Value, m.Groups(2).Value))
         Finally
             IO.File.Delete(orphan)
+        End Try
+        Dim fullSize As String = IO.Path.Combine(site.Root, "src/Pictures/FullSize")
+        IO.Directory.Move(fullSize, fullSize & ".hidden")
+        Try
+            Dim page As String = site.Download("/Thumbnail.aspx")
+            Assert.Contains(">Cricket Forum gallery</span>", page)
+            Assert.DoesNotContain("Pictures/Thumbnails/", page)
+        Finally
+            IO.Directory.Move(fullSize & ".hidden", fullSize)
         End Try
     End Sub
 
