@@ -6,9 +6,9 @@ Public Class Success
     End Sub
 
     ''' <summary>
-    ''' Handles timerHome.Tick despite its name; a tick does no work here.
+    ''' A tick does no work here.
     ''' </summary>
-    Protected Sub Timer1_Tick(sender As Object, e As EventArgs) Handles timerHome.Tick
+    Protected Sub timerHome_Tick(sender As Object, e As EventArgs) Handles timerHome.Tick
 
     End Sub
 
