@@ -1,4 +1,3 @@
-Imports System.ComponentModel.DefaultValueAttribute
 Imports System.Web.UI.WebControls
 
 ''' <summary>
