@@ -67,29 +67,24 @@ Public Partial Class Site
     End Sub
 
     Private Sub TextOnImage(ByVal OldImage As String, ByVal NewImage As String, ByVal Text As String, ByVal Format As System.Drawing.Imaging.ImageFormat, ByVal Font As System.Drawing.Font, ByVal Color As System.Drawing.Color, ByVal Position As System.Drawing.Point)
-        Dim AddText As System.Drawing.Graphics
+        Dim Canvas As System.Drawing.Graphics
         Dim Image As System.Drawing.Image
-        Dim Tmp As System.Drawing.Bitmap
-        Dim NewColor As System.Drawing.SolidBrush
-        Dim Dimens As System.Drawing.Size
+        Dim Banner As System.Drawing.Bitmap
+        Dim TextBrush As System.Drawing.SolidBrush
         ' GDI+ keeps the source file open, so the output must be a different file from the
         ' template.
         Image = System.Drawing.Image.FromFile(Server.MapPath(OldImage))
-        NewColor = New SolidBrush(Color)
-        With Dimens
-            .Height = Image.Height
-            .Width = Image.Width
-        End With
+        TextBrush = New SolidBrush(Color)
         ' Copying into a new Bitmap lets Graphics draw on it even when the template uses indexed
         ' pixels.
-        Tmp = New System.Drawing.Bitmap(Image, Dimens)
-        AddText = System.Drawing.Graphics.FromImage(Tmp)
-        AddText.DrawString(Text, Font, NewColor, Position)
-        Tmp.Save(Server.MapPath(NewImage), Format)
-        AddText.Dispose()
-        Tmp.Dispose()
+        Banner = New System.Drawing.Bitmap(Image, Image.Size)
+        Canvas = System.Drawing.Graphics.FromImage(Banner)
+        Canvas.DrawString(Text, Font, TextBrush, Position)
+        Banner.Save(Server.MapPath(NewImage), Format)
+        Canvas.Dispose()
+        Banner.Dispose()
         Image.Dispose()
-        NewColor.Dispose()
+        TextBrush.Dispose()
         Font.Dispose()
     End Sub
 
